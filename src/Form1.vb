@@ -1,0 +1,102 @@
+Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
+
+Friend Class Form1
+	<System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
+		MyBase.New()
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+	End Sub
+
+	Private Sub DTPicker1_FormatSize(ByVal eventSender As System.Object, ByVal eventArgs As AxMSComCtl2.DDTPickerEvents_FormatSizeEvent) Handles DTPicker1.FormatSize
+		Dim newVal As String
+		
+		If eventArgs.callbackField = "XX" Then
+			newVal = CStr(WeekNumber(DTPicker1.Value))
+			eventArgs.Size = Len(newVal)
+		End If
+		
+	End Sub
+	Private Sub Form1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+		DTPicker1.Format = MSComCtl2.FormatConstants.dtpCustom
+		' "XX" is not a date code, so the control asks FormatSize and FormatEvent for its text.
+		' Both handlers must test this same string.
+		DTPicker1.CustomFormat = "dd yy XX"
+		
+		DTPicker1.Value = Today
+	End Sub
+	
+	Private Sub DTPicker1_FormatEvent(ByVal eventSender As System.Object, ByVal eventArgs As AxMSComCtl2.DDTPickerEvents_FormatEvent) Handles DTPicker1.FormatEvent
+		If eventArgs.callbackField = "XX" Then
+			eventArgs.formattedString = VB6.Format(WeekNumber(DTPicker1.Value), "00")
+		End If
+	End Sub
+	
+	''' <summary>
+	''' Weeks run Sunday to Saturday, and week 1 ends on the year's first Saturday. For example, 1
+	''' Jan 2025 is a Wednesday, so 1–4 Jan are week 1.
+	''' </summary>
+	Public Function WeekNumber(ByVal inDate As Date) As Short
+		Dim SmallestMonth As Short
+		Dim LastRun As Short
+		Dim i, j, tempInt As Short
+		Dim tempDate As Date
+		
+		If Not IsDate(inDate) Then Exit Function
+		
+		i = 0
+		Do 
+			j = j + 1
+			Do
+				If (j = Month(inDate) And i >= DateAndTime.Day(inDate)) Or j > Month(inDate) Then
+					WeekNumber = tempInt
+					Exit Function
+				End If
+				i = i + 1
+				' Each case moves i to that week's Saturday.
+				Select Case Weekday(j & "/" & i & "/" & Year(inDate))
+					Case 1 'Sunday
+						SmallestMonth = 6
+						i = i + SmallestMonth
+						
+					Case 2 'Monday
+						SmallestMonth = 5
+						i = i + SmallestMonth
+						
+					Case 3 'Tuesday
+						SmallestMonth = 4
+						i = i + SmallestMonth
+						
+					Case 4 'Wednesday
+						SmallestMonth = 3
+						i = i + SmallestMonth
+						
+					Case 5 'Thursday
+						SmallestMonth = 2
+						i = i + SmallestMonth
+						
+					Case 6 'Friday
+						SmallestMonth = 1
+						i = i + SmallestMonth
+				End Select
+				
+				
+				tempInt = tempInt + 1
+				
+				If Not IsDate(j & "/" & (i + 1) & "/" & Year(inDate)) Then
+					
+					i = i - SmallestMonth
+					Do While IsDate(j & "/" & i & "/" & Year(inDate))
+						i = i + 1
+					Loop
+					i = i - 1
+					
+					' This is how many days of the next month fall in this week, so the shared
+					' week is not counted twice. A month ending on a Wednesday gives 3.
+					i = 7 - Weekday(CDate(j & "/" & i & "/" & Year(inDate)))
+					Exit Do
+				End If
+			Loop 
+		Loop Until j = 12
+		WeekNumber = tempInt
+	End Function
+End Class
