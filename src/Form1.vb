@@ -11,7 +11,7 @@ Friend Class Form1
 		Dim newVal As String
 		
 		If eventArgs.callbackField = "XX" Then
-			newVal = CStr(WeekNumber(DTPicker1.Value))
+			newVal = VB6.Format(WeekNumber(DTPicker1.Value), "00")
 			eventArgs.Size = Len(newVal)
 		End If
 		
@@ -53,7 +53,7 @@ Friend Class Form1
 				End If
 				i = i + 1
 				' Each case moves i to that week's Saturday.
-				Select Case Weekday(j & "/" & i & "/" & Year(inDate))
+				Select Case Weekday(DateSerial(Year(inDate), j, i))
 					Case 1 'Sunday
 						SmallestMonth = 6
 						i = i + SmallestMonth
@@ -82,17 +82,17 @@ Friend Class Form1
 				
 				tempInt = tempInt + 1
 				
-				If Not IsDate(j & "/" & (i + 1) & "/" & Year(inDate)) Then
+				If Month(DateSerial(Year(inDate), j, i + 1)) <> j Then
 					
 					i = i - SmallestMonth
-					Do While IsDate(j & "/" & i & "/" & Year(inDate))
+					Do While Month(DateSerial(Year(inDate), j, i)) = j
 						i = i + 1
 					Loop
 					i = i - 1
 					
 					' This is how many days of the next month fall in this week, so the shared
 					' week is not counted twice. A month ending on a Wednesday gives 3.
-					i = 7 - Weekday(CDate(j & "/" & i & "/" & Year(inDate)))
+					i = 7 - Weekday(DateSerial(Year(inDate), j, i))
 					Exit Do
 				End If
 			Loop 

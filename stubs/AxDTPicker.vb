@@ -1,5 +1,6 @@
 ' Stands in for the DTPicker ActiveX control, which has no COM here to host it: a DateTimePicker
-' that asks its FormatSize and FormatEvent handlers for the text of each run of X in CustomFormat.
+' that asks its FormatSize and FormatEvent handlers for the text of each run of X in CustomFormat,
+' padded or cut to the size FormatSize gives.
 Imports System.ComponentModel
 Imports System.Reflection
 Imports System.Text.RegularExpressions
@@ -77,7 +78,7 @@ Namespace AxMSComCtl2
             RaiseEvent FormatSize(Me, sizeArgs)
             Dim textArgs As New DDTPickerEvents_FormatEvent With {.callbackField = field.Value, .formattedString = ""}
             RaiseEvent FormatEvent(Me, textArgs)
-            Dim text As String = If(textArgs.formattedString, "").PadRight(sizeArgs.Size)
+            Dim text As String = If(textArgs.formattedString, "").PadRight(sizeArgs.Size).Substring(0, sizeArgs.Size)
             Return If(text = "", "", "'" & text & "'")
         End Function
 

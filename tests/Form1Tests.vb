@@ -39,4 +39,17 @@ Public Class Form1Tests
             Assert.Equal(week, form.WeekNumber(New Date(y, m, d)))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub WeekNumberDoesNotDependOnADayFirstCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Using form As New Form1()
+                Assert.Equal(CShort(51), form.WeekNumber(New Date(2026, 12, 15)))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
