@@ -36,9 +36,9 @@ Friend Class Form1
 	''' Jan 2025 is a Wednesday, so 1–4 Jan are week 1.
 	''' </summary>
 	Public Function WeekNumber(ByVal inDate As Date) As Short
-		Dim SmallestMonth As Short
+		Dim DaysToSaturday As Short
 		Dim LastRun As Short
-		Dim i, j, tempInt As Short
+		Dim i, j, WeekCount As Short
 		Dim tempDate As Date
 		
 		If Not IsDate(inDate) Then Exit Function
@@ -48,43 +48,43 @@ Friend Class Form1
 			j = j + 1
 			Do
 				If (j = Month(inDate) And i >= DateAndTime.Day(inDate)) Or j > Month(inDate) Then
-					WeekNumber = tempInt
+					WeekNumber = WeekCount
 					Exit Function
 				End If
 				i = i + 1
 				' Each case moves i to that week's Saturday.
 				Select Case Weekday(DateSerial(Year(inDate), j, i))
 					Case 1 'Sunday
-						SmallestMonth = 6
-						i = i + SmallestMonth
+						DaysToSaturday = 6
+						i = i + DaysToSaturday
 						
 					Case 2 'Monday
-						SmallestMonth = 5
-						i = i + SmallestMonth
+						DaysToSaturday = 5
+						i = i + DaysToSaturday
 						
 					Case 3 'Tuesday
-						SmallestMonth = 4
-						i = i + SmallestMonth
+						DaysToSaturday = 4
+						i = i + DaysToSaturday
 						
 					Case 4 'Wednesday
-						SmallestMonth = 3
-						i = i + SmallestMonth
+						DaysToSaturday = 3
+						i = i + DaysToSaturday
 						
 					Case 5 'Thursday
-						SmallestMonth = 2
-						i = i + SmallestMonth
+						DaysToSaturday = 2
+						i = i + DaysToSaturday
 						
 					Case 6 'Friday
-						SmallestMonth = 1
-						i = i + SmallestMonth
+						DaysToSaturday = 1
+						i = i + DaysToSaturday
 				End Select
 				
 				
-				tempInt = tempInt + 1
+				WeekCount = WeekCount + 1
 				
 				If Month(DateSerial(Year(inDate), j, i + 1)) <> j Then
 					
-					i = i - SmallestMonth
+					i = i - DaysToSaturday
 					Do While Month(DateSerial(Year(inDate), j, i)) = j
 						i = i + 1
 					Loop
@@ -97,6 +97,6 @@ Friend Class Form1
 				End If
 			Loop 
 		Loop Until j = 12
-		WeekNumber = tempInt
+		WeekNumber = WeekCount
 	End Function
 End Class
