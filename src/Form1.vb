@@ -8,11 +8,8 @@ Friend Class Form1
 	End Sub
 
 	Private Sub DTPicker1_FormatSize(ByVal eventSender As System.Object, ByVal eventArgs As AxMSComCtl2.DDTPickerEvents_FormatSizeEvent) Handles DTPicker1.FormatSize
-		Dim newVal As String
-		
 		If eventArgs.callbackField = "XX" Then
-			newVal = VB6.Format(WeekNumber(DTPicker1.Value), "00")
-			eventArgs.Size = Len(newVal)
+			eventArgs.Size = Len(VB6.Format(WeekNumber(DTPicker1.Value), "00"))
 		End If
 		
 	End Sub
@@ -37,9 +34,7 @@ Friend Class Form1
 	''' </summary>
 	Public Function WeekNumber(ByVal inDate As Date) As Short
 		Dim DaysToSaturday As Short
-		Dim LastRun As Short
 		Dim i, j, WeekCount As Short
-		Dim tempDate As Date
 		
 		If Not IsDate(inDate) Then Exit Function
 		
